@@ -10,6 +10,13 @@ Namespace BloggerAPI
 Public Interface IMetaWeblogger
 End Interface
 
+'Blogger API
+Public Interface IBlogger
+    Inherits IXmlRpcProxy
+    <XmlRpcMethod("blogger.getRecentPosts")> _
+    Function getRecentPosts(ByVal appkey As String, ByVal blogid As String, ByVal user As String, ByVal password As String, ByVal numberOfPosts As Integer) As Post()
+End Interface
+
 'MovableType拡張　mt-xmlrpc
 Public Interface IMT
     ''' <summary>

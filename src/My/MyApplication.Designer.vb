@@ -17,7 +17,7 @@ Namespace My
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.sblo2wp.Main
+            Me.MainForm = Global.sblo2wp.Form1
         End Sub
     End Class
 End Namespace
