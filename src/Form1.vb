@@ -41,16 +41,16 @@ Public Class Form1
         ' This must be the byte count. UTF-8 encodes non-ASCII characters in several bytes, so the
         ' string length would be too short.
         request.ContentLength = xmlReq.Length
-        Dim rpcReq As Stream = request.GetRequestStream()
-        rpcReq.Write(xmlReq, 0, xmlReq.Length)
-        ' The request stream must be closed before GetResponse sends the request.
-        rpcReq.Close()
         ' 受信する
         Dim response As HttpWebResponse = Nothing
         Dim doc As New XmlDocument
         ' With no resolver, loading does not fetch external DTDs or entities.
         doc.XmlResolver = Nothing
         Try
+            Dim rpcReq As Stream = request.GetRequestStream()
+            rpcReq.Write(xmlReq, 0, xmlReq.Length)
+            ' The request stream must be closed before GetResponse sends the request.
+            rpcReq.Close()
             response = request.GetResponse()
             Dim resSt As Stream = response.GetResponseStream()
             doc.Load(resSt)
@@ -70,10 +70,11 @@ Public Class Form1
         ' A fault response has no params element, so server errors also take this branch.
         If xmlNode Is Nothing Then
             '見つからないときの処理
-            Label1.Text += "該当する投稿が見つかりませんでした。"
+            Label1.Text = "該当する投稿が見つかりませんでした。"
             Exit Sub
         End If
         '見つかった場合
+        Label1.Text = ""
         xmlNodes = xmlNode.SelectNodes("//member")
         For Each parentNode As XmlNode In xmlNodes
             If parentNode.SelectSingleNode("name").InnerText = "content" Then

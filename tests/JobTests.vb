@@ -41,14 +41,19 @@ Public Class JobTests
     Private Shared Function ClickOn(ByVal blog As String, ByVal button As String) As String
         Dim server As Process = StartServer(blog)
         Try
-            Using form As New sblo2wp.Form1
-                form.Show()
-                CType(form.Controls(button), Button).PerformClick()
-                Return form.Controls("Label1").Text
-            End Using
+            Return Click(button)
         Finally
             StopServer(server)
         End Try
+    End Function
+
+    ' Shows Form1, clicks the named button and returns Label1's text.
+    Private Shared Function Click(ByVal button As String) As String
+        Using form As New sblo2wp.Form1
+            form.Show()
+            CType(form.Controls(button), Button).PerformClick()
+            Return form.Controls("Label1").Text
+        End Using
     End Function
 
     <Fact>
@@ -67,6 +72,9 @@ Public Class JobTests
         Assert.EndsWith("new & <b>post</b><hr />", text)
         Assert.DoesNotContain("old post", text)
         Assert.EndsWith("該当する投稿が見つかりませんでした。", ClickOn(Account & "other" & vbLf & TwoPosts, "Button1"))
+        ' With the server gone, the connection is refused and the error is shown.
+        StopServer(StartServer(""))
+        Assert.StartsWith("エラー：", Click("Button1"))
     End Sub
 
     <Fact>
